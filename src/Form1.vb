@@ -19,6 +19,12 @@ Public Class Form1
     ''' TrustedCerts registry value, with hashes separated by "|".
     ''' </summary>
     Public Shared atrustedcerts As New ArrayList
+    ''' <summary>
+    ''' The certificate dialog. Shared, so the certificate callbacks fill the same instance that
+    ''' dlgcs shows, whatever thread they run on.
+    ''' </summary>
+    Public Shared dlgCert As New dlgCert
+    Public Delegate Sub VoidCallback()
     Dim nitem As New ListViewItem
     Public apools As New ArrayList
     Public adesktops As New ArrayList

@@ -37,7 +37,7 @@ Public Class Horizon
         Public Property machinebase As MachineBase
         Public Property desktopdata As MachineBase
         Public Property data As MachineBase
-        Public Property BaseInfo As MachineBase
+        Public Property base As MachineBase
     End Class
     Public Class PoolEnts
         Public Property results As New List(Of poolentresults)
@@ -88,7 +88,7 @@ Public Class Horizon
     End Class
     Public Class UserData
         Public Property id As String
-        Public Property UserAccountInfo As UserBase
+        Public Property base As UserBase
     End Class
     Public Class UserBase
         Public Property domain As String
