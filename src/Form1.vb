@@ -31,7 +31,7 @@ Public Class Form1
     Public bcurrentuser As Boolean = False
     Public scsuser As String
     Public CsPassword As String
-    Public scerthash As String
+    Public Shared scerthash As String
     Public ssession As String
     Public cookies As New System.Net.CookieContainer
     Public csrftoken As String
@@ -239,18 +239,18 @@ Public Class Form1
         Try
             'Check the reg key
             Dim skey As String
-            skey = "Software\VMware Flings\Horizon Unmanaged"
+            skey = "Software\EvteTo Flings\Horizon Unmanaged"
             If reg_key_exists(skey) = False Then
                 Try
-                    Registry.CurrentUser.CreateSubKey("Software\VMware Flings\Horizon Unmanaged")
+                    Registry.CurrentUser.CreateSubKey("Software\EvteTo Flings\Horizon Unmanaged")
                 Catch ex As Exception
                     MessageBox.Show("Error: " & ex.Message)
                 End Try
             End If
 
-            If Reg_Read("Software\VMware Flings\Horizon Unmanaged", "TrustedCerts") <> "NO_VALUE" Then
+            If Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "TrustedCerts") <> "NO_VALUE" Then
                 Dim sTemp As String
-                sTemp = Reg_Read("Software\VMware Flings\Horizon Unmanaged", "TrustedCerts")
+                sTemp = Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "TrustedCerts")
                 If InStr(sTemp, "|") > 0 Then
                     Dim saCerts As Array
                     saCerts = Split(sTemp, "|")
@@ -262,9 +262,9 @@ Public Class Form1
                 End If
             End If
 
-            If Reg_Read("Software\VMware Flings\Horizon Unmanaged", "ConnServer") <> "NO_VALUE" Then
+            If Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer") <> "NO_VALUE" Then
                 Dim sTesm As String
-                sTesm = Reg_Read("Software\VMware Flings\Horizon Unmanaged", "ConnServer")
+                sTesm = Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer")
                 txtconnserver.Text = sTesm
             End If
 
@@ -296,8 +296,8 @@ Public Class Form1
     ''' <summary>
     ''' A certificate is accepted only when its hash string is in atrustedcerts, whatever
     ''' sslPolicyErrors reports. The dlgCert labels are filled on every call so the certificate can
-    ''' be shown afterwards. The method is Shared, so it writes scerthash through the default Form1
-    ''' instance.
+    ''' be shown afterwards. The method is Shared and may run on another thread, so scerthash is
+    ''' Shared too.
     ''' </summary>
     Public Shared Function ServerCertificateValidationCallback( _
     ByVal sender As Object, _
@@ -410,7 +410,7 @@ Public Class Form1
                     ' Creates a manual, unmanaged, dedicated pool with no automatic assignment and
                     ' no machines. The access group id comes from CreatePool.htag, which GetAG
                     ' fills.
-                    Dim sdata As String = "{""base"":{""name"":""" & CreatePool.txtPoolName.Text & """,""displayName"":""" & CreatePool.txtPoolDisplay.Text & """,""description"":""Created at " & Now & " by " & Environment.UserName & " using Horizon Unmanaged Machines" & """,""accessGroup"":""" & CreatePool.htag(CreatePool.cmbag.Text) & """},""desktopSettings"":{""enabled"":true,""cloudManaged"":false,""cloudAssigned"":false,""deleting"":false,""connectionServerRestrictions"":null,""logoffSettings"":{""powerPolicy"":""TAKE_NO_POWER_ACTION"",""automaticLogoffPolicy"":""NEVER"",""automaticLogoffMinutes"":120,""allowUsersToResetMachines"":false,""allowMultipleSessionsPerUser"":false,""deleteOrRefreshMachineAfterLogoff"":""NEVER"",""refreshOsDiskAfterLogoff"":""NEVER"",""refreshPeriodDaysForReplicaOsDisk"":1,""refreshThresholdPercentageForReplicaOsDisk"":1},""displayProtocolSettings"":{""supportedDisplayProtocols"":[""PCOIP"",""RDP"",""BLAST""],""defaultDisplayProtocol"":""" & sproto & """,""allowUsersToChooseProtocol"":true,""pcoipDisplaySettings"":{""renderer3D"":""DISABLED"",""enableGRIDvGPUs"":false,""vRamSizeMB"":96,""vRamSizeKB"":0,""maxNumberOfMonitors"":""2"",""maxResolutionOfAnyOneMonitor"":""WUXGA""},""enableHTMLAccess"":" & CreatePool.chkHTML.Checked & ",""enableCollaboration"":" & CreatePool.chkSC.Checked & "},""flashSettings"":{""quality"":""NO_CONTROL"",""throttling"":""DISABLED""},""mirageConfigurationOverrides"":{""overrideGlobalSetting"":false,""enabled"":false},""clientRestrictions"":false,""shortcutLocations"":null,""supportedSessionType"":""DESKTOP""},""type"":""MANUAL"",""manualDesktopSpec"":{""userAssignment"":{""userAssignment"":""DEDICATED"",""automaticAssignment"":false},""source"":""UNMANAGED"",""machines"":[],""viewStorageAcceleratorSettings"":{""useViewStorageAccelerator"":false,""viewComposerDiskTypes"":""OS_DISKS"",""regenerateViewStorageAcceleratorDays"":7,""blackoutTimes"":null}},""globalEntitlementData"":null}"
+                    Dim sdata As String = "{""base"":{""name"":""" & CreatePool.txtPoolName.Text & """,""displayName"":""" & CreatePool.txtPoolDisplay.Text & """,""description"":""Created at " & Now & " by " & Environment.UserName & " using Horizon Unmanaged Machines" & """,""accessGroup"":""" & CreatePool.htag(CreatePool.cmbag.Text) & """},""desktopSettings"":{""enabled"":true,""cloudManaged"":false,""cloudAssigned"":false,""deleting"":false,""connectionServerRestrictions"":null,""logoffSettings"":{""powerPolicy"":""TAKE_NO_POWER_ACTION"",""automaticLogoffPolicy"":""NEVER"",""automaticLogoffMinutes"":120,""allowUsersToResetMachines"":false,""allowMultipleSessionsPerUser"":false,""deleteOrRefreshMachineAfterLogoff"":""NEVER"",""refreshOsDiskAfterLogoff"":""NEVER"",""refreshPeriodDaysForReplicaOsDisk"":1,""refreshThresholdPercentageForReplicaOsDisk"":1},""displayProtocolSettings"":{""supportedDisplayProtocols"":[""PCOIP"",""RDP"",""BLAST""],""defaultDisplayProtocol"":""" & sproto & """,""allowUsersToChooseProtocol"":true,""pcoipDisplaySettings"":{""renderer3D"":""DISABLED"",""enableGRIDvGPUs"":false,""vRamSizeMB"":96,""vRamSizeKB"":0,""maxNumberOfMonitors"":""2"",""maxResolutionOfAnyOneMonitor"":""WUXGA""},""enableHTMLAccess"":" & LCase(CreatePool.chkHTML.Checked) & ",""enableCollaboration"":" & LCase(CreatePool.chkSC.Checked) & "},""flashSettings"":{""quality"":""NO_CONTROL"",""throttling"":""DISABLED""},""mirageConfigurationOverrides"":{""overrideGlobalSetting"":false,""enabled"":false},""clientRestrictions"":false,""shortcutLocations"":null,""supportedSessionType"":""DESKTOP""},""type"":""MANUAL"",""manualDesktopSpec"":{""userAssignment"":{""userAssignment"":""DEDICATED"",""automaticAssignment"":false},""source"":""UNMANAGED"",""machines"":[],""viewStorageAcceleratorSettings"":{""useViewStorageAccelerator"":false,""viewComposerDiskTypes"":""OS_DISKS"",""regenerateViewStorageAcceleratorDays"":7,""blackoutTimes"":null}},""globalEntitlementData"":null}"
                     Dim rData As Byte() = System.Text.Encoding.UTF8.GetBytes(sdata)
                     request.ContentLength = rData.Length
                     Dim requestStream As IO.Stream = request.GetRequestStream()
@@ -722,7 +722,7 @@ Public Class Form1
             Else
                 horizonserver = txtconnserver.Text
                 ' The server is saved before login, so it persists even if the login fails.
-                Reg_Write("Software\VMware Flings\Horizon Unmanaged", "ConnServer", txtconnserver.Text)
+                Reg_Write("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer", txtconnserver.Text)
                 dlgcs.ShowDialog()
                 Exit Sub
             End If
