@@ -12,6 +12,7 @@ Imports System.Text.Json.Nodes
 Imports Microsoft.AspNetCore.Builder
 Imports Microsoft.AspNetCore.Hosting
 Imports Microsoft.AspNetCore.Http
+Imports Microsoft.Extensions.Hosting
 Imports Microsoft.Extensions.Logging
 
 Module Program
@@ -35,8 +36,9 @@ Module Program
         builder.WebHost.ConfigureKestrel(Sub(k) k.Listen(IPAddress.Loopback, CInt(args(0)), Sub(l) l.UseHttps(cert)))
         Dim app = builder.Build()
         app.Run(New RequestDelegate(AddressOf Handle))
+        app.Start()
         System.Console.WriteLine("Listening on port " & args(0))
-        app.Run()
+        app.WaitForShutdown()
     End Sub
 
     Function MakeCertificate() As X509Certificate2
