@@ -15,7 +15,7 @@ Public Class LoginTests
                        Assert.Equal("Horizon Version: 8.0.0-standin", main.lblVersion.Text)
                        Assert.True(main.btnentitle.Enabled And main.btnCreatePool.Enabled And main.btnRegistered.Enabled And main.btnRefreshPools.Enabled)
                        Assert.False(main.btnConnectCS.Enabled)
-                       Assert.Contains(Form1.scerthash, main.Reg_Read(RegKey, "TrustedCerts"))
+                       Assert.Contains(Form1.dlgCert.lbl256fp.Text.Replace("Thumbprint: ", ""), main.Reg_Read(RegKey, "TrustedCerts"))
                    End Sub)
             ' A new start of the program knows only the certificates kept in the registry.
             Form1.atrustedcerts.Clear()
