@@ -45,6 +45,7 @@ Public Module UI
     ReadOnly MessageText As FieldInfo = GetType(MessageBox).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm").GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
 
     Sub New()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(RegKey, False)
         Dim worker As New Thread(Sub()
                                      Dim timer As New System.Windows.Forms.Timer With {.Interval = 150}
                                      AddHandler timer.Tick, AddressOf Answer
@@ -69,11 +70,12 @@ Public Module UI
         Jobs.Add(Sub()
                      Try
                          Pending.Clear()
-                         Seen.Clear()
+                                      Seen.Clear()
                          With Global.HorizonUnmanagedMachines.My.MyProject.Forms
-                             ' The program closes its log at exit; a test's next start must too.
+                             ' A new start has closed the last one's log and holds no certificates but the registry's.
                              If .m_Form1 IsNot Nothing AndAlso .m_Form1.fstream IsNot Nothing Then .m_Form1.fstream.Close()
                              .Form1 = Nothing
+                             Form1.atrustedcerts.Clear()
                              .dlgcs = Nothing
                              .CreatePool = Nothing
                              .Pools = Nothing
@@ -86,7 +88,7 @@ Public Module UI
                      End Try
                      done.Set()
                  End Sub)
-        If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("Waiting for: " & String.Join(", ", Pending.Select(Function(p) p.Key)))
+        If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("Waiting for: " & String.Join(", ", Pending.Select(Function(p) p.Key)) & "; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Text & If(f.Visible, "", " (hidden)") & If(Handled.Contains(f), " (answered)", ""))) & "; seen: " & String.Join(" | ", Seen))
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 

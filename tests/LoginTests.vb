@@ -17,8 +17,6 @@ Public Class LoginTests
                        Assert.False(main.btnConnectCS.Enabled)
                        Assert.Contains(Form1.dlgCert.lbl256fp.Text.Replace("Thumbprint: ", ""), main.Reg_Read(RegKey, "TrustedCerts"))
                    End Sub)
-            ' A new start of the program knows only the certificates kept in the registry.
-            Form1.atrustedcerts.Clear()
             UI.Run(Sub(main)
                        Dim prefilled As String = ""
                        Expect("Login To Horizon Connection Server", Sub(form)
