@@ -7,7 +7,8 @@ Imports System.Web.Script.Serialization
 Public Class CreatePool
     Public htag As New Hashtable
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        Create_Pool()
+        ' A refused name or a No to the prompt keeps the dialog open for another try or Cancel.
+        If Create_Pool() = False Then Exit Sub
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
@@ -17,17 +18,17 @@ Public Class CreatePool
         Me.Close()
     End Sub
 
-    Public Sub Create_Pool()
+    Public Function Create_Pool() As Boolean
 
         ' Only an empty name is rejected here; a name of spaces goes on to the server check.
         If txtPoolName.Text = "" Then
             MsgBox("Enter a Pool Name", vbInformation + vbOKOnly, "Enter Pool Name")
-            Exit Sub
+            Return False
         End If
         Dim answer As Integer = MsgBox("Are you sure you want to create a manual pool?", vbQuestion + vbYesNo, "Create Pool?")
         If answer <> vbYes Then
             MsgBox("Create Pool Cancelled", vbExclamation + vbOKOnly, "Cancelled")
-            Exit Sub
+            Return False
         End If
 
         Dim urlpoolname As New Uri("https://" + Form1.txtconnserver.Text + "/view-vlsi/rest/v1/Validator/validateName")
@@ -36,7 +37,7 @@ Public Class CreatePool
         Form1.getdata(urlpoolname, "application/json", "POST", "IsUnique")
         If Form1.bunique = False Then
             MsgBox("Pool name is in use - please use another name", vbExclamation + vbOKOnly, "Name in Use")
-            Exit Sub
+            Return False
         End If
 
         Dim url2 As New Uri("https://" + Form1.txtconnserver.Text + "/view-vlsi/rest/v1//desktop/create")
@@ -44,8 +45,8 @@ Public Class CreatePool
 
         ' This blocks the UI thread for one second before the dialog closes.
         System.Threading.Thread.Sleep(1000)
-
-    End Sub
+        Return True
+    End Function
 
     Private Sub CreatePool_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim url2 As New Uri("https://" + Form1.txtconnserver.Text + "/view-vlsi/rest/v1/AccessGroup/List")

@@ -51,16 +51,19 @@ Public Class PoolTests
             UI.Run(Sub(main)
                        Login(main, server)
                        Seen.Clear()
-                       For Each name In {"", "Other", "Physical"}
-                           Dim poolName = name
-                           Expect("Create Manual Pool", Sub(form)
-                                                            CType(form, CreatePool).txtPoolName.Text = poolName
+                       Dim stillOpen As New List(Of Boolean)
+                       Expect("Create Manual Pool", Sub(form)
+                                                        For Each name In {"", "Other", "Physical"}
+                                                            CType(form, CreatePool).txtPoolName.Text = name
+                                                            If name = "Other" Then Expect("Create Pool?", DialogResult.No)
                                                             CType(form, CreatePool).OK_Button.PerformClick()
-                                                        End Sub)
-                           If name = "Other" Then Expect("Create Pool?", DialogResult.No)
-                           main.btnCreatePool.PerformClick()
-                       Next
-                       Assert.Equal({"Create Manual Pool", "Enter Pool Name", "Create Manual Pool", "Create Pool?", "Cancelled", "Create Manual Pool", "Create Pool?", "Name in Use"}, Seen.Select(Function(s) s.Split(":"c)(0)))
+                                                            stillOpen.Add(form.Visible)
+                                                        Next
+                                                        CType(form, CreatePool).Cancel_Button.PerformClick()
+                                                    End Sub)
+                       main.btnCreatePool.PerformClick()
+                       Assert.Equal({True, True, True}, stillOpen)
+                       Assert.Equal({"Create Manual Pool", "Enter Pool Name", "Create Pool?", "Cancelled", "Create Pool?", "Name in Use"}, Seen.Select(Function(s) s.Split(":"c)(0)))
                        Assert.Equal({"Physical"}, main.cmbpools.Items.Cast(Of String))
                    End Sub)
         End Using
