@@ -10,8 +10,8 @@ Imports HorizonUnmanagedMachines.Horizon
 
 ''' <summary>
 ''' Main window. The public fields also carry the inputs and outputs of getdata. Callers set
-''' susertoadd, stheuserdomain, smachinefromcsv and sthepool before a call, then read smachine,
-''' sinpool, saddtopoolstatus or bunique after it.
+''' susertoadd, stheuserdomain, smachinefromcsv and sthepool or spoolid before a call, then read
+''' smachine, sinpool, saddtopoolstatus or bunique after it.
 ''' </summary>
 Public Class Form1
     ''' <summary>
@@ -45,8 +45,8 @@ Public Class Form1
     Public smachine As String
     Public smachinefromcsv As String
     ''' <summary>
-    ''' Maps pool name to pool id. Every request looks up the id through the pool name in sthepool,
-    ''' so sthepool must be a name present here.
+    ''' Maps pool name to pool id. The pool details requests look up the id through the pool name in
+    ''' sthepool, so sthepool must be a name present here; the add and entitle run uses spoolid.
     ''' </summary>
     Public htpools As New Hashtable
     Public saddtopoolstatus As String
@@ -391,8 +391,8 @@ Public Class Form1
                     requestStream.Write(rData, 0, rData.Length)
                     requestStream.Close()
                 Case Is = "SearchRegMachine"
-                    ' The filter uses Contains, and only the first hit is used. A CSV name that is
-                    ' part of a longer registered name can resolve to that other machine.
+                    ' The filter uses Contains, so the parse step keeps only the machine whose name,
+                    ' or its part before the first dot, is the CSV name.
                     Dim sdata As String = "{""entityType"":""RegisteredPhysicalMachineInfo"",""queryEntityType"":""RegisteredPhysicalMachineInfo"",""sortDescending"":false,""startingOffset"": 0,""filter"": {""type"":""And"",""filters"": [{""type"": ""Contains"",""memberName"": ""machineBase.name"",""value"":""" & smachinefromcsv & """}]}}"
                     Dim rData As Byte() = System.Text.Encoding.UTF8.GetBytes(sdata)
                     request.ContentLength = rData.Length
@@ -424,9 +424,8 @@ Public Class Form1
                     requestStream.Write(rData, 0, rData.Length)
                     requestStream.Close()
                 Case Is = "GetPoolEntitlements"
-                    ' htpools(sthepool) must resolve to a pool id; an unknown name inserts an
-                    ' empty value.
-                    Dim sdata As String = "{""entityType"":""EntitledUserOrGroupLocalSummaryView"",""queryEntityType"":""EntitledUserOrGroupLocalSummaryView"",""sortDescending"":false,""startingOffset"":0,""filter"":{""type"":""Contains"",""memberName"":""localData.desktops"",""value"":[""" & htpools(sthepool) & """]}}"
+                    ' spoolid is the pool id that btnentitle_Click took for the run.
+                    Dim sdata As String = "{""entityType"":""EntitledUserOrGroupLocalSummaryView"",""queryEntityType"":""EntitledUserOrGroupLocalSummaryView"",""sortDescending"":false,""startingOffset"":0,""filter"":{""type"":""Contains"",""memberName"":""localData.desktops"",""value"":[""" & spoolid & """]}}"
                     Dim rData As Byte() = System.Text.Encoding.UTF8.GetBytes(sdata)
                     request.ContentLength = rData.Length
                     Dim requestStream As IO.Stream = request.GetRequestStream()
@@ -449,7 +448,7 @@ Public Class Form1
                 Case Is = "AddMachinetoPool"
                     ' Adds one machine per request. smachine must hold the registered machine id
                     ' from SearchRegMachine.
-                    Dim sdata As String = "{""id"":""" & htpools(sthepool) & """, ""machines"": [""" & smachine & """]}"
+                    Dim sdata As String = "{""id"":""" & spoolid & """, ""machines"": [""" & smachine & """]}"
                     Dim rData As Byte() = System.Text.Encoding.UTF8.GetBytes(sdata)
                     request.ContentLength = rData.Length
                     Dim requestStream As IO.Stream = request.GetRequestStream()
@@ -466,7 +465,7 @@ Public Class Form1
                     requestStream.Close()
                 Case Is = "AddUserToPool"
                     ' The body is an array holding a single user-to-pool entitlement.
-                    Dim sdata As String = "[{""userOrGroup"":""" & dicusersbydomain(stheuserdomain).Item(susertoadd) & """,""resource"":""" & htpools(sthepool) & """}]"
+                    Dim sdata As String = "[{""userOrGroup"":""" & dicusersbydomain(stheuserdomain).Item(susertoadd) & """,""resource"":""" & spoolid & """}]"
                     Dim rData As Byte() = System.Text.Encoding.UTF8.GetBytes(sdata)
                     request.ContentLength = rData.Length
                     Dim requestStream As IO.Stream = request.GetRequestStream()
@@ -510,19 +509,20 @@ Public Class Form1
                     Dim thejason As String = "[" & responseString & "]"
                     Dim rresp As List(Of PoolEnts) = DirectCast(js.Deserialize(thejason, GetType(List(Of PoolEnts))), List(Of PoolEnts))
                     ' The pool's entitlement list is replaced, not merged.
-                    If dicpoolents.ContainsKey(htpools(sthepool)) Then
-                        dicpoolents.Remove(htpools(sthepool))
+                    If dicpoolents.ContainsKey(spoolid) Then
+                        dicpoolents.Remove(spoolid)
                     End If
                     Dim alents As New ArrayList
                     For pe As Integer = 0 To rresp(0).results.Count - 1
                         alents.Add(rresp(0).results(pe).id)
                     Next
-                    dicpoolents.Add(htpools(sthepool), alents)
+                    dicpoolents.Add(spoolid, alents)
 
                 Case Is = "SearchRegMachine"
                     smachine = ""
                     Dim thejason As String = "[" & responseString & "]"
                     Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    rresp(0).results.RemoveAll(Function(m) LCase(m.machinebase.name) <> LCase(smachinefromcsv) And LCase(Split(m.machinebase.name, ".")(0)) <> LCase(smachinefromcsv))
                     If rresp(0).results.Count = 0 Then
                         smachine = "Not_Found"
                     Else
@@ -654,6 +654,7 @@ Public Class Form1
                     smachine = ""
                     Dim thejason As String = "[" & responseString & "]"
                     Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    rresp(0).results.RemoveAll(Function(m) LCase(m.base.name) <> LCase(smachinefromcsv) And LCase(Split(m.base.name, ".")(0)) <> LCase(smachinefromcsv))
                     If rresp(0).results.Count = 0 Then
                         smachine = "Not_Found"
                     Else
@@ -754,6 +755,9 @@ Public Class Form1
             For Each item In lstPools.Items
                 alitems.Add(item)
             Next
+            ' The run's requests use this pool id, so changing or refreshing the pools while it
+            ' runs does not move its rows to another pool.
+            spoolid = htpools(sthepool)
             btnentitle.Enabled = False
             ImportThread = New Thread(New ThreadStart(AddressOf adddtanddents))
             ImportThread.Start()
@@ -950,7 +954,7 @@ Public Class Form1
                         Thread.Sleep(500)
                         write_log("Check if " & susertoadd & " is already entitled to the pool " & sthepool)
                         ' Compares the user id with the cached entitlement ids for the pool id.
-                        If dicpoolents(htpools(sthepool)).Contains(dicusersbydomain(stheuserdomain).Item(susertoadd)) Then
+                        If dicpoolents(spoolid).Contains(dicusersbydomain(stheuserdomain).Item(susertoadd)) Then
                             saddtopoolstatus = saddtopoolstatus & " | Already Entitled to Pool"
                             setvalues = New VoidCallback(Sub() thing.SubItems.Item(3).Text = saddtopoolstatus)
                             lstPools.Invoke(setvalues)
