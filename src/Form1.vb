@@ -99,77 +99,78 @@ Public Class Form1
             Dim setvalues As [Delegate] = New VoidCallback(Sub() lstPools.Items.Clear())
             lstPools.Invoke(setvalues)
             Dim saTEMP(0) As String
-            Dim objReader As New System.IO.StreamReader(OpenFileDialog1.FileName)
-            Dim i As Integer = 0
-            Dim sTemp As String = ""
-            Do While objReader.Peek() <> -1
-                ' The count includes the header and Not_Read lines. Rows read before the limit
-                ' stay in the list, but returning here skips enabling the entitle button.
-                If i = "2000" Then
-                    MsgBox("You can only import 2000 desktops into a pool" & vbCrLf & "Please Create Another Pool", MsgBoxStyle.Exclamation, "Max size per pool reached")
-                    Exit Sub
-                End If
-                sTemp = ""
-                sTemp = objReader.ReadLine()
-                ' All double quotes are removed, so quoted fields load. A comma inside quotes
-                ' still splits the field.
-                If InStr(sTemp, Chr(34)) > 0 Then
-                    sTemp = Replace(sTemp, Chr(34), "")
-                    write_log("Detected and removing quote symbol")
-                End If
-                ' Any line without a comma, including a header without one, becomes a Not_Read
-                ' row. The header is skipped only when it contains a comma.
-                If InStr(sTemp, ",") < 1 Then
-                    setvalues = New VoidCallback(Sub() nitem = lstPools.Items.Add("Not_Read"))
-                    lstPools.Invoke(setvalues)
-                    setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not_Read"))
-                    lstPools.Invoke(setvalues)
-                    setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not_Read"))
-                    lstPools.Invoke(setvalues)
-                    setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not able to read - make sure line is comma separated"))
-                    lstPools.Invoke(setvalues)
-                Else
-                    Dim saParts As Array
-                    If i = 0 Then
-                        i += 1
-                        Continue Do
+            Using objReader As New System.IO.StreamReader(OpenFileDialog1.FileName)
+                Dim i As Integer = 0
+                Dim sTemp As String = ""
+                Do While objReader.Peek() <> -1
+                    ' The count includes the header and Not_Read lines. Rows read before the limit
+                    ' stay in the list, but returning here skips enabling the entitle button.
+                    If i = "2000" Then
+                        MsgBox("You can only import 2000 desktops into a pool" & vbCrLf & "Please Create Another Pool", MsgBoxStyle.Exclamation, "Max size per pool reached")
+                        Exit Sub
                     End If
-                    ' Only the first two fields are used; any extra columns are ignored.
-                    saParts = Split(sTemp, ",")
-                    ' nitem is a shared field. Control.Invoke is synchronous, so the SubItems.Add
-                    ' calls that follow always land on the item created here, before the next row
-                    ' replaces nitem.
-                    setvalues = New VoidCallback(Sub() nitem = lstPools.Items.Add(LCase(Trim(saParts(0)))))
-                    lstPools.Invoke(setvalues)
-                    ' With a backslash, the text before it is the domain and the text after it is
-                    ' the user. Only the first two parts are kept.
-                    If InStr(saParts(1), "\") > 0 Then
-                        Dim saDomainType As Array
-                        saDomainType = Split(saParts(1), "\")
-                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saDomainType(0))))
+                    sTemp = ""
+                    sTemp = objReader.ReadLine()
+                    ' All double quotes are removed, so quoted fields load. A comma inside quotes
+                    ' still splits the field.
+                    If InStr(sTemp, Chr(34)) > 0 Then
+                        sTemp = Replace(sTemp, Chr(34), "")
+                        write_log("Detected and removing quote symbol")
+                    End If
+                    ' Any line without a comma, including a header without one, becomes a Not_Read
+                    ' row. The header is skipped only when it contains a comma.
+                    If InStr(sTemp, ",") < 1 Then
+                        setvalues = New VoidCallback(Sub() nitem = lstPools.Items.Add("Not_Read"))
                         lstPools.Invoke(setvalues)
-                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saDomainType(1))))
+                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not_Read"))
+                        lstPools.Invoke(setvalues)
+                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not_Read"))
+                        lstPools.Invoke(setvalues)
+                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add("Not able to read - make sure line is comma separated"))
                         lstPools.Invoke(setvalues)
                     Else
-                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add("No Domain"))
+                        Dim saParts As Array
+                        If i = 0 Then
+                            i += 1
+                            Continue Do
+                        End If
+                        ' Only the first two fields are used; any extra columns are ignored.
+                        saParts = Split(sTemp, ",")
+                        ' nitem is a shared field. Control.Invoke is synchronous, so the SubItems.Add
+                        ' calls that follow always land on the item created here, before the next row
+                        ' replaces nitem.
+                        setvalues = New VoidCallback(Sub() nitem = lstPools.Items.Add(LCase(Trim(saParts(0)))))
                         lstPools.Invoke(setvalues)
-                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saParts(1))))
-                        lstPools.Invoke(setvalues)
-                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add("This user cannot be processed without a domain"))
+                        ' With a backslash, the text before it is the domain and the text after it is
+                        ' the user. Only the first two parts are kept.
+                        If InStr(saParts(1), "\") > 0 Then
+                            Dim saDomainType As Array
+                            saDomainType = Split(saParts(1), "\")
+                            setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saDomainType(0))))
+                            lstPools.Invoke(setvalues)
+                            setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saDomainType(1))))
+                            lstPools.Invoke(setvalues)
+                        Else
+                            setvalues = New VoidCallback(Sub() nitem.SubItems.Add("No Domain"))
+                            lstPools.Invoke(setvalues)
+                            setvalues = New VoidCallback(Sub() nitem.SubItems.Add(Trim(saParts(1))))
+                            lstPools.Invoke(setvalues)
+                            setvalues = New VoidCallback(Sub() nitem.SubItems.Add("This user cannot be processed without a domain"))
+                            lstPools.Invoke(setvalues)
+                        End If
+                        setvalues = New VoidCallback(Sub() nitem.SubItems.Add(""))
                         lstPools.Invoke(setvalues)
                     End If
-                    setvalues = New VoidCallback(Sub() nitem.SubItems.Add(""))
-                    lstPools.Invoke(setvalues)
+                    i += 1
+                Loop
+                ' The entitle button is enabled only once a session exists.
+                If lstPools.Items.Count > 0 And ssession <> "" Then
+                    setvalues = New VoidCallback(Sub() btnentitle.Enabled = True)
+                    btnentitle.Invoke(setvalues)
                 End If
-                i += 1
-            Loop
-            ' The entitle button is enabled only once a session exists.
-            If lstPools.Items.Count > 0 And ssession <> "" Then
-                setvalues = New VoidCallback(Sub() btnentitle.Enabled = True)
-                btnentitle.Invoke(setvalues)
-            End If
-            MsgBox("Done reading " & i - 1 & " lines from the .CSV file", MsgBoxStyle.Information, "Done Reading")
-            write_log("Read " & i & " lines from CSV")
+                MsgBox("Done reading " & i - 1 & " lines from the .CSV file", MsgBoxStyle.Information, "Done Reading")
+                write_log("Read " & i & " lines from CSV")
+            End Using
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.Exclamation, "Error Importing CSV")
         End Try
@@ -182,6 +183,7 @@ Public Class Form1
             reg_key_exists = False
         Else
             reg_key_exists = True
+            thekey.Close()
         End If
     End Function
     ''' <summary>
@@ -210,6 +212,7 @@ Public Class Form1
         Try
             RegKey = Registry.CurrentUser.OpenSubKey(spath, True)
             sValue = RegKey.GetValue(sname)
+            RegKey.Close()
             If sValue = Nothing Then
                 Reg_Read = "NO_VALUE"
             Else
@@ -233,7 +236,7 @@ Public Class Form1
     End Function
     ''' <summary>
     ''' Creates the registry key, loads the trusted certificate hashes and the last server, then
-    ''' opens the log. Errors are swallowed, and write_log depends on fstream being opened here.
+    ''' opens the log. Errors are swallowed, and write_log writes only when fstream was opened here.
     ''' </summary>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -289,7 +292,8 @@ Public Class Form1
     ''' worker threads.
     ''' </summary>
     Sub write_log(stext As String)
-
+        ' No log is written when Form1_Load could not open it.
+        If fstream Is Nothing Then Exit Sub
         fstream.WriteLine(DateTime.Now & "," & stext)
         fstream.Flush()
     End Sub
@@ -489,6 +493,7 @@ Public Class Form1
             ' read response stream into a string via StreamReader
             Dim reader As New System.IO.StreamReader(responseStream)
             responseString = reader.ReadToEnd()
+            reader.Close()
             Dim js As New JavaScriptSerializer()
             Select Case thequery
                 Case Is = "GetPools"
@@ -830,10 +835,10 @@ Public Class Form1
                     write_log(smachinefromcsv & " not found in registered devices - checking pools")
                     'can add these later in case they need to be added to the pool
                     sinpool = ""
-                    ' hmachines caches pool search results for this run, "Not_Found" included.
+                    ' hmachines caches the pool found for each machine in this run, "" for none.
                     If hmachines.ContainsKey(smachinefromcsv) Then
                         write_log(smachinefromcsv & " found locally in hashtable")
-                        smachine = hmachines.Item(smachinefromcsv)
+                        sinpool = hmachines.Item(smachinefromcsv)
                     Else
                         write_log(smachinefromcsv & " not found locally in hashtable - running query")
                         theuri = New System.Uri("https://" & txtconnserver.Text & "/view-vlsi/rest/v1/queryservice/query")
@@ -842,7 +847,7 @@ Public Class Form1
                         If hmachines.ContainsKey(smachinefromcsv) Then
                             'nop
                         Else
-                            hmachines.Add(smachinefromcsv, smachine)
+                            hmachines.Add(smachinefromcsv, sinpool)
                         End If
 
                     End If
