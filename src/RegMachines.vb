@@ -10,7 +10,7 @@ Public Class RegMachines
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub
-    Private Sub RegMachinesvb_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RegMachines_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim item As New ListViewItem
 
         ' Reads the server name from the default Form1 instance's text box; if that text doesn't
