@@ -499,8 +499,8 @@ Public Class Form1
                 Case Is = "GetPools"
                     ' The single JSON object is wrapped in brackets so it deserializes as a
                     ' one-element list. rresp(0) is therefore the whole response.
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of desktop_pools) = DirectCast(js.Deserialize(thejason, GetType(List(Of desktop_pools))), List(Of desktop_pools))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of desktop_pools) = DirectCast(js.Deserialize(thejson, GetType(List(Of desktop_pools))), List(Of desktop_pools))
                     cmbpools.Items.Clear()
                     For x As Integer = 0 To rresp(0).results.Count - 1
                         ' Only pools with an UNMANAGED source are listed. Hashtable.Add throws on
@@ -511,8 +511,8 @@ Public Class Form1
                         End If
                     Next
                 Case Is = "GetPoolEntitlements"
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of PoolEnts) = DirectCast(js.Deserialize(thejason, GetType(List(Of PoolEnts))), List(Of PoolEnts))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of PoolEnts) = DirectCast(js.Deserialize(thejson, GetType(List(Of PoolEnts))), List(Of PoolEnts))
                     ' The pool's entitlement list is replaced, not merged.
                     If dicpoolents.ContainsKey(spoolid) Then
                         dicpoolents.Remove(spoolid)
@@ -525,8 +525,8 @@ Public Class Form1
 
                 Case Is = "SearchRegMachine"
                     smachine = ""
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejson, GetType(List(Of machines))), List(Of machines))
                     rresp(0).results.RemoveAll(Function(m) LCase(m.machinebase.name) <> LCase(smachinefromcsv) And LCase(Split(m.machinebase.name, ".")(0)) <> LCase(smachinefromcsv))
                     If rresp(0).results.Count = 0 Then
                         smachine = "Not_Found"
@@ -535,8 +535,8 @@ Public Class Form1
                     End If
                 Case Is = "SearchAllReg"
                     alregmachines.Clear()
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejson, GetType(List(Of machines))), List(Of machines))
                     ' Callers test alregmachines(0) for "Not_Found".
                     If rresp(0).results.Count = 0 Then
                         alregmachines.Add("Not_Found")
@@ -555,8 +555,8 @@ Public Class Form1
                 ' they are not wrapped.
                 Case Is = "GetVersion"
 
-                    Dim thejason As String = responseString
-                    Dim rresp As List(Of ConnectionServers) = DirectCast(js.Deserialize(thejason, GetType(List(Of ConnectionServers))), List(Of ConnectionServers))
+                    Dim thejson As String = responseString
+                    Dim rresp As List(Of ConnectionServers) = DirectCast(js.Deserialize(thejson, GetType(List(Of ConnectionServers))), List(Of ConnectionServers))
 
                     For x As Integer = 0 To rresp.Count - 1
                         ' localConnectionServer is compared with the string "True".
@@ -565,8 +565,8 @@ Public Class Form1
                         End If
                     Next
                 Case Is = "GetMachineData"
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejson, GetType(List(Of machines))), List(Of machines))
                     For r As Integer = 0 To rresp(0).results.Count - 1
                         ' Writes straight to Pools controls, so this case must run on the UI
                         ' thread.
@@ -583,19 +583,19 @@ Public Class Form1
 
                 Case Is = "GetAG"
                     CreatePool.htag.Clear()
-                    Dim thejason As String = responseString
-                    Dim rresp As List(Of AssignmentGroup) = DirectCast(js.Deserialize(thejason, GetType(List(Of AssignmentGroup))), List(Of AssignmentGroup))
+                    Dim thejson As String = responseString
+                    Dim rresp As List(Of AssignmentGroup) = DirectCast(js.Deserialize(thejson, GetType(List(Of AssignmentGroup))), List(Of AssignmentGroup))
                     For r As Integer = 0 To rresp.Count - 1
                         CreatePool.htag.Add(rresp(r).AssignmentGroupBase.name, rresp(r).id)
                     Next
                 Case Is = "IsUnique"
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of PoolUnique) = DirectCast(js.Deserialize(thejason, GetType(List(Of PoolUnique))), List(Of PoolUnique))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of PoolUnique) = DirectCast(js.Deserialize(thejson, GetType(List(Of PoolUnique))), List(Of PoolUnique))
                     bunique = rresp(0).isUnique
                 Case Is = "SearchUser"
-                    Dim thejason As String = "[" & responseString & "]"
+                    Dim thejson As String = "[" & responseString & "]"
                     Dim htuser As New Hashtable
-                    Dim rresp As List(Of User) = DirectCast(js.Deserialize(thejason, GetType(List(Of User))), List(Of User))
+                    Dim rresp As List(Of User) = DirectCast(js.Deserialize(thejson, GetType(List(Of User))), List(Of User))
                     ' A missing user is cached as "Not_Found".
                     If rresp(0).results.Count = 0 Then
                         If dicusersbydomain.ContainsKey(stheuserdomain) = False Then
@@ -627,9 +627,9 @@ Public Class Form1
                     End If
 
                 Case Is = "CacheDomain"
-                    Dim thejason As String = "[" & responseString & "]"
+                    Dim thejson As String = "[" & responseString & "]"
                     Dim htcachedomainusers As New Hashtable
-                    Dim rresp As List(Of User) = DirectCast(js.Deserialize(thejason, GetType(List(Of User))), List(Of User))
+                    Dim rresp As List(Of User) = DirectCast(js.Deserialize(thejson, GetType(List(Of User))), List(Of User))
                     If rresp(0).results.Count = 0 Then
                         'log an error that not caching enmy users
                         write_log("Unable to cache " & stheuserdomain & " domain users")
@@ -657,8 +657,8 @@ Public Class Form1
 
                 Case Is = "SearchPoolMachine"
                     smachine = ""
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejason, GetType(List(Of machines))), List(Of machines))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of machines) = DirectCast(js.Deserialize(thejson, GetType(List(Of machines))), List(Of machines))
                     rresp(0).results.RemoveAll(Function(m) LCase(m.base.name) <> LCase(smachinefromcsv) And LCase(Split(m.base.name, ".")(0)) <> LCase(smachinefromcsv))
                     If rresp(0).results.Count = 0 Then
                         smachine = "Not_Found"
@@ -698,8 +698,8 @@ Public Class Form1
                     saddtopoolstatus = saddtopoolstatus & " |  Added user to Pool"
 
                 Case Is = "PoolDetails"
-                    Dim thejason As String = "[" & responseString & "]"
-                    Dim rresp As List(Of PoolDetails) = DirectCast(js.Deserialize(thejason, GetType(List(Of PoolDetails))), List(Of PoolDetails))
+                    Dim thejson As String = "[" & responseString & "]"
+                    Dim rresp As List(Of PoolDetails) = DirectCast(js.Deserialize(thejson, GetType(List(Of PoolDetails))), List(Of PoolDetails))
                     Pools.txtPoolName.Text = rresp(0).PoolBaseInfo.displayname
                     Pools.txtPoolType.Text = rresp(0).type
                     Pools.txtSource.Text = rresp(0).source
