@@ -98,14 +98,13 @@ Public Class Form1
 
             Dim setvalues As [Delegate] = New VoidCallback(Sub() lstPools.Items.Clear())
             lstPools.Invoke(setvalues)
-            Dim saTEMP(0) As String
             Using objReader As New System.IO.StreamReader(OpenFileDialog1.FileName)
                 Dim i As Integer = 0
                 Dim sTemp As String = ""
                 Do While objReader.Peek() <> -1
                     ' The count includes the header and Not_Read lines. Rows read before the limit
                     ' stay in the list, but returning here skips enabling the entitle button.
-                    If i = "2000" Then
+                    If i = 2000 Then
                         MsgBox("You can only import 2000 desktops into a pool" & vbCrLf & "Please Create Another Pool", MsgBoxStyle.Exclamation, "Max size per pool reached")
                         Exit Sub
                     End If
@@ -113,8 +112,8 @@ Public Class Form1
                     sTemp = objReader.ReadLine()
                     ' All double quotes are removed, so quoted fields load. A comma inside quotes
                     ' still splits the field.
-                    If InStr(sTemp, Chr(34)) > 0 Then
-                        sTemp = Replace(sTemp, Chr(34), "")
+                    If InStr(sTemp, ControlChars.Quote) > 0 Then
+                        sTemp = Replace(sTemp, ControlChars.Quote, "")
                         write_log("Detected and removing quote symbol")
                     End If
                     ' Any line without a comma, including a header without one, becomes a Not_Read
@@ -266,9 +265,7 @@ Public Class Form1
             End If
 
             If Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer") <> "NO_VALUE" Then
-                Dim sTesm As String
-                sTesm = Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer")
-                txtconnserver.Text = sTesm
+                txtconnserver.Text = Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "ConnServer")
             End If
 
             sappuser = (Environment.UserDomainName & "\" & Environment.UserName)
@@ -315,10 +312,9 @@ Public Class Form1
 
             Dim sans As MsgBoxResult = MsgBox("Certificate has expired on " & certificate.GetExpirationDateString & vbNewLine & "Would you still like to connect?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "Certificate Has Expired")
             If sans = MsgBoxResult.Yes Then
-                Dim sdasf As String = ""
-                sdasf = certificate.GetCertHashString
+                Dim shash As String = certificate.GetCertHashString
                 For Each cert As String In Form1.atrustedcerts
-                    If cert = sdasf Then
+                    If cert = shash Then
                         dlgCert.lblIssuedBy.Text = "Issued By: " & certificate.Issuer
                         dlgCert.lblIssuedto.Text = "Issued To: " & certificate.Subject
                         dlgCert.lblsn.Text = "Serial Number: " & certificate.GetSerialNumberString
@@ -338,10 +334,9 @@ Public Class Form1
             Else
             End If
         Else
-            Dim sdasf As String = ""
-            sdasf = certificate.GetCertHashString
+            Dim shash As String = certificate.GetCertHashString
             For Each cert As String In Form1.atrustedcerts
-                If cert = sdasf Then
+                If cert = shash Then
                     dlgCert.lblIssuedBy.Text = "Issued By: " & certificate.Issuer
                     dlgCert.lblIssuedto.Text = "Issued To: " & certificate.Subject
                     dlgCert.lblsn.Text = "Serial Number: " & certificate.GetSerialNumberString
@@ -363,7 +358,7 @@ Public Class Form1
 
 
     Public Sub getdata(ByVal uri As Uri, ByVal contentType As String, ByVal method As String, ByVal thequery As String)
-        Dim responseString As [String] = ""
+        Dim responseString As String = ""
         Try
             ' create the HttpWebRequest object
             Dim request As System.Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(uri), System.Net.HttpWebRequest)
@@ -781,7 +776,6 @@ Public Class Form1
         Try
             Dim setvalues As [Delegate]
             Dim hmachines As New Hashtable
-            Dim htu As New Hashtable
             Dim theuri As System.Uri
 
             ' Any control created on the UI thread can serve as the Invoke target.

@@ -15,9 +15,7 @@ Public Class Pools
     End Sub
 
     Private Sub Pools_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim j As ListViewItem
         Form1.sthepool = ""
-        j = New ListViewItem
         Me.cmbpools.Items.Clear()
         Dim pool
         For Each pool In Form1.htpools.Keys

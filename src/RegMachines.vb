@@ -11,8 +11,6 @@ Public Class RegMachines
         Me.Close()
     End Sub
     Private Sub RegMachines_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim item As New ListViewItem
-
         ' Reads the server name from the default Form1 instance's text box; if that text doesn't
         ' form a valid host, New Uri throws before any request.
         Dim requestUri As Uri = New Uri("https://" + Form1.txtconnserver.Text + "/view-vlsi/rest/v1/queryservice/query")

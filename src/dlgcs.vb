@@ -70,7 +70,6 @@ Public Class dlgcs
         End Try
     End Sub
     Public Function SendRequest(ByVal uri As Uri, ByVal jsonDataBytes() As Byte, ByVal contentType As String, ByVal method As String) As String
-        Dim myvar As String = uri.ToString
         Try
 
             Dim request As HttpWebRequest = WebRequest.Create(uri)
@@ -154,7 +153,7 @@ Public Class dlgcs
                         response.Close()
                         Return "Success"
                     Catch wb As WebException
-                        If wb.Status = "2" Then
+                        If wb.Status = WebExceptionStatus.ConnectFailure Then
                             Return "Failed"
                         ElseIf InStr(wb.Message, "404") > 0 Then
                             MsgBox(wb.Message, vbExclamation, "Error")
@@ -187,15 +186,12 @@ Public Class dlgcs
         Me.txtusername.Text = ""
         Me.txtpw.Text = ""
         Me.txtdomain.Text = ""
-        Dim suextr As String
         ' A stored "NO_VALUE" leaves the box empty.
         If Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Username") <> "NO_VALUE" Then
-            suextr = Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Username")
-            Me.txtusername.Text = suextr
+            Me.txtusername.Text = Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Username")
         End If
         If Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Domain") <> "NO_VALUE" Then
-            suextr = Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Domain")
-            Me.txtdomain.Text = suextr
+            Me.txtdomain.Text = Form1.Reg_Read("Software\EvteTo Flings\Horizon Unmanaged", "Domain")
         End If
         Me.txtusername.Focus()
     End Sub
