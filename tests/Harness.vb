@@ -70,7 +70,7 @@ Public Module UI
         Jobs.Add(Sub()
                      Try
                          Pending.Clear()
-                                      Seen.Clear()
+                         Seen.Clear()
                          With Global.HorizonUnmanagedMachines.My.MyProject.Forms
                              ' A new start has closed the last one's log and holds no certificates but the registry's.
                              If .m_Form1 IsNot Nothing AndAlso .m_Form1.fstream IsNot Nothing Then .m_Form1.fstream.Close()
